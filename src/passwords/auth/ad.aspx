@@ -1,5 +1,5 @@
-<%@ Page AutoEventWireup="false" CodeFile="ad.aspx.vb" Inherits="passwords_auth_ad"
-    Language="vb" ViewStateEncryptionMode="Always" ValidateRequestMode="Disabled" %>
+<%@ Page AutoEventWireup="false" CodeBehind="ad.aspx.vb" Inherits="passwords_auth_ad"
+    Language="vb" ViewStateEncryptionMode="Always" %>
 
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
 
@@ -12,6 +12,9 @@
     <asp:Literal ID="litHead" runat="server"></asp:Literal>
     <telerik:RadCodeBlock runat="server" ID="RadCodeBlock1">
         <script type="text/javascript">
+            function clickLogonButton() {
+                <%= Page.ClientScript.GetPostBackEventReference(LogonButton, "") %>;
+            }
         </script>
     </telerik:RadCodeBlock>
 </head>
