@@ -37,7 +37,7 @@ Public Class DialogTests
     End Function
 
     Shared Function AlertCount() As Integer
-        Return File.ReadAllLines(Path.Combine(Root, "run/mail.log")).Count(Function(line) line.Contains("tester' failed to authenticate (Active Directory Authentication) from 127.0.0.1"))
+        Return File.ReadAllLines(Path.Combine(Root, "run/mail.log")).Count(Function(line) line.Contains("alice' failed to authenticate (Active Directory Authentication) from 127.0.0.1"))
     End Function
 
     Class Browser
@@ -54,7 +54,7 @@ Public Class DialogTests
             Return Keep(Client.GetAsync(DialogUrl).Result)
         End Function
 
-        Function PostBack(target As String, Optional userID As String = "corp\tester", Optional password As String = "") As HttpResponseMessage
+        Function PostBack(target As String, Optional userID As String = "", Optional password As String = "") As HttpResponseMessage
             Dim form As New Dictionary(Of String, String)(Fields)
             form("__EVENTTARGET") = target
             form("UserID") = userID
@@ -113,12 +113,23 @@ Public Class DialogTests
     End Sub
 
     <Fact>
-    Sub ARefusedBindShowsTheStatusAlertsAndAudits()
+    Sub TheRightPasswordOpensThePasswordList()
+        Dim browser As New Browser("corp\tester")
+        browser.Open()
+        Dim audited As Long = AuditCount("successfully authenticated")
+        Dim response As HttpResponseMessage = browser.PostBack("LogonButton", "CORP\alice", "Corp-Pa55word")
+        Assert.Equal(HttpStatusCode.Found, response.StatusCode)
+        Assert.Equal("/passwords/shared/viewpasswords.aspx?PasswordListID=901", response.Headers.Location.OriginalString)
+        Assert.Equal(audited + 1, AuditCount("successfully authenticated"))
+    End Sub
+
+    <Fact>
+    Sub TheControllerRefusesAWrongPassword()
         Dim browser As New Browser("corp\tester")
         browser.Open()
         Dim audited As Long = AuditCount("failed to authenticate")
         Dim alerts As Integer = AlertCount()
-        browser.PostBack("LogonButton", "corp\tester", "wrong")
+        browser.PostBack("LogonButton", "corp\alice", "wrong")
         Assert.Equal("Status: Incorrect UserName or Password", browser.Status)
         Assert.Contains("color:Red;", browser.Html)
         Assert.Contains("{""enabled"":true,""interval"":1000,""uniqueID"":""Timer1""}", browser.Html)
@@ -130,7 +141,7 @@ Public Class DialogTests
     Sub SixTicksBringBackAwaitingLogin()
         Dim browser As New Browser("corp\tester")
         browser.Open()
-        browser.PostBack("LogonButton", "corp\tester", "wrong")
+        browser.PostBack("LogonButton", "corp\alice", "wrong")
         For tick As Integer = 1 To 5
             browser.PostBack("Timer1")
             Assert.Equal("Status: Incorrect UserName or Password", browser.Status)
