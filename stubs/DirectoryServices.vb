@@ -25,7 +25,7 @@ Namespace System.DirectoryServices
                 If Connection Is Nothing Then
                     Dim server As New Uri(Path)
                     Dim ldap As New LdapConnection()
-                    ldap.Connect(server.Host, If(server.Port > 0, server.Port, LdapConnection.DEFAULT_PORT))
+                    ldap.Connect(server.Host, server.Port)
                     ldap.Bind(Username, Password)
                     Connection = ldap
                 End If
