@@ -9,7 +9,15 @@ Partial Class passwords_auth_ad
     Inherits System.Web.UI.Page
     Implements System.Web.SessionState.IRequiresSessionState
 
-    Public Shared Counter As Integer = 0
+    ' The ticks since this page's last refused logon, kept in its view state.
+    Public Property Counter As Integer
+        Get
+            Return CInt(ViewState("Counter"))
+        End Get
+        Set(value As Integer)
+            ViewState("Counter") = value
+        End Set
+    End Property
 
 
     Protected Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
@@ -81,6 +89,7 @@ Partial Class passwords_auth_ad
         Dim strFQDN As String = ""
 
         Dim strUserDomain() As String = strUserDomainUser.Split("\")
+        If strUserDomain.Length = 1 Then strUserDomain = {"", strUserDomainUser}
         Dim strUserDomain_User As String = strUserDomain(1)
         Dim strUserDomain_Domain As String = strUserDomain(0)
         Dim strUserDomain_Path As String = ""
@@ -122,11 +131,11 @@ Partial Class passwords_auth_ad
                 search.Filter = "(SAMAccountName=" & strFilterUser & ")"
                 search.PropertiesToLoad.Add("cn")
                 Dim result As SearchResult = search.FindOne()
+                search.Dispose()
 
                 If (result Is Nothing) Then
                     Status = False
                     strMessage = "Login failed - please check user name or password"
-                    Passwordstate.Authenticate.SendFailedLoginAttemptAlert(LCase(UserID.Text), "Active Directory")
                 Else
                     Status = True
                     Session("LoginFailureCount") = 0
@@ -136,6 +145,7 @@ Partial Class passwords_auth_ad
                 Status = False
                 strMessage = "Login failed - please check user name or password"
             End Try
+            entry.Dispose()
 
             If Status Then
                 Session("PasswordListAuthenticated_" & Session("PasswordListID")) = True
@@ -146,6 +156,7 @@ Partial Class passwords_auth_ad
                 StatusLabel.ForeColor = Color.Red
 
                 Timer1.Enabled = True
+                Counter = 0
 
                 Passwordstate.Authenticate.SendFailedLoginAttemptAlert(LCase(UserID.Text), "Active Directory")
             End If

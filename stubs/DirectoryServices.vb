@@ -10,6 +10,7 @@ Namespace System.DirectoryServices
     End Enum
 
     Public Class DirectoryEntry
+        Inherits ComponentModel.Component
         Private ReadOnly Path, Username, Password As String
         Private Connection As LdapConnection
 
@@ -19,22 +20,34 @@ Namespace System.DirectoryServices
             Me.Password = password
         End Sub
 
-        ' Binds to the host (and port) of the LDAP:// path; throws where the controller refuses.
+        ' Binds to the host (and port) of the LDAP:// path; where the controller refuses, closes the connection and throws.
         Public ReadOnly Property NativeObject As Object
             Get
                 If Connection Is Nothing Then
                     Dim server As New Uri(Path)
                     Dim ldap As New LdapConnection()
-                    ldap.Connect(server.Host, server.Port)
-                    ldap.Bind(Username, Password)
+                    Try
+                        ldap.Connect(server.Host, server.Port)
+                        ldap.Bind(Username, Password)
+                    Catch
+                        ldap.Disconnect()
+                        Throw
+                    End Try
                     Connection = ldap
                 End If
                 Return Connection
             End Get
         End Property
+
+        ' Closes the connection that NativeObject bound.
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If Connection IsNot Nothing Then Connection.Disconnect()
+            MyBase.Dispose(disposing)
+        End Sub
     End Class
 
     Public Class DirectorySearcher
+        Inherits ComponentModel.Component
         Private ReadOnly SearchRoot As DirectoryEntry
         Public Filter As String
         Public ReadOnly PropertiesToLoad As New List(Of String)

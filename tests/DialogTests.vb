@@ -102,12 +102,14 @@ Public Class DialogTests
         Assert.Matches("function clickLogonButton\(\) \{\s*__doPostBack\('LogonButton',''\);", browser.Html)
     End Sub
 
-    <Fact>
-    Sub ADomainWithNoRowFailsTheQuery()
+    <Theory>
+    <InlineData("nodomain\tester")>
+    <InlineData("tester")>
+    Sub ADomainWithNoRowFailsTheQuery(userID As String)
         Dim browser As New Browser("corp\tester")
         browser.Open()
         Dim audited As Long = AuditCount("failed to authenticate")
-        browser.PostBack("LogonButton", "nodomain\tester", "secret")
+        browser.PostBack("LogonButton", userID, "secret")
         Assert.Equal("Login failed - error querying Active Directory", browser.Status)
         Assert.Equal(audited + 1, AuditCount("failed to authenticate"))
     End Sub
