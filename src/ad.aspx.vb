@@ -56,7 +56,7 @@ Partial Class passwords_auth_ad
 
 
     Sub QueryPasswordListOptions()
-        Dim dt As New DataTable
+        Dim dt As DataTable
         Dim row As DataRow
 
         dt = Passwordstate.PasswordList.QueryPasswordListAccess(New String() {Session("PasswordListID")})
@@ -79,9 +79,6 @@ Partial Class passwords_auth_ad
 
     Sub AuthenticateAD()
         Dim SQL As String = ""
-        Dim strDomain As String = ""
-        Dim strLDAP As String = ""
-        Dim strUser As String = ""
         Dim Status As Boolean = False
         Dim strMessage As String = ""
         Dim strUserDomainUser As String = LCase(UserID.Text)
@@ -92,9 +89,7 @@ Partial Class passwords_auth_ad
         If strUserDomain.Length = 1 Then strUserDomain = {"", strUserDomainUser}
         Dim strUserDomain_User As String = strUserDomain(1)
         Dim strUserDomain_Domain As String = strUserDomain(0)
-        Dim strUserDomain_Path As String = ""
         Dim strUserDomain_Full As String = ""
-        Dim strUserDomain_Name As String = ""
 
         Dim connection As New OleDb.OleDbConnection("Provider=SQLNCLI11;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
         connection.Open()
